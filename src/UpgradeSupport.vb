@@ -1,0 +1,12 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.Windows.Forms
+Imports DAO
+
+Friend Module UpgradeSupport
+	''' <summary>
+	''' One shared DAO engine, created on the module's first use.
+	''' </summary>
+	Friend DAODBEngine_definst As DAO.DBEngine = New DAO.DBEngine
+End Module
