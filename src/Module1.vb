@@ -11,10 +11,11 @@ Partial Module Module1
         Dim key As RegistryKey
         Dim Wert As String
         ' The subkey must exist, because OpenSubKey returns Nothing otherwise and the next line
-        ' then throws. It is opened writable, so write access to it is required.
-        key = Registry.LocalMachine.OpenSubKey(NameKey, True)
+        ' then throws.
+        key = Registry.LocalMachine.OpenSubKey(NameKey)
         ' A missing value comes back as Nothing, which is passed on to the caller unchanged.
         Wert = CType(key.GetValue(NameValue), String)
+        key.Close()
         tt = Wert
 
 
@@ -31,8 +32,12 @@ Partial Module Module1
         myDataViewV = Nothing
         myDsv = New DataSet
         myConnectionV.Open()
-        myAdapter = New OleDbDataAdapter("SELECT * FROM bbenutzer", myConnectionV)
-        myAdapter.Fill(myDsv, "bbenutzer")
+        Try
+            myAdapter = New OleDbDataAdapter("SELECT * FROM bbenutzer", myConnectionV)
+            myAdapter.Fill(myDsv, "bbenutzer")
+        Finally
+            myConnectionV.Close()
+        End Try
         myDataViewV = New DataView(myDsv.Tables("bbenutzer"))
         ' Only the first user row is read, with column 14 taken by position in the SELECT *
         ' result. An empty table makes Item(0) throw.

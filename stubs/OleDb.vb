@@ -14,6 +14,10 @@ Namespace Global.System.Data.OleDb
         Public Sub Open()
             Db.Open()
         End Sub
+
+        Public Sub Close()
+            Db.Close()
+        End Sub
     End Class
 
     Public Class OleDbDataAdapter
@@ -24,7 +28,8 @@ Namespace Global.System.Data.OleDb
         End Sub
 
         Public Function Fill(ByVal dataSet As DataSet, ByVal srcTable As String) As Integer
-            Return Adapter.Fill(dataSet, srcTable)
+            Fill = Adapter.Fill(dataSet, srcTable)
+            Adapter.SelectCommand.Dispose()
         End Function
     End Class
 End Namespace

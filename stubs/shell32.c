@@ -21,7 +21,6 @@ int ShellExecuteA(int hwnd, const char *verb, const char *file, const char *para
     }
     argv[argc] = 0;
     if (fork() == 0) {
-        if (dir && *dir && chdir(dir)) _exit(127);
         execv(file, argv);
         _exit(127);
     }

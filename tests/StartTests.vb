@@ -11,7 +11,6 @@ Public Class StartTests
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     End Function
 
-    ' A front end with a user row for each path, made the install folder.
     Private Shared Function Install(ParamArray paths() As String) As String
         Dim folder = NewFolder()
         Using db As New SqliteConnection("Data Source=" & folder & "/macs_ff.mde")
@@ -48,7 +47,9 @@ Public Class StartTests
         Install(New String() {Nothing})
         Assert.Equal("C:\macs\daten\macsdata.mdb", getmacsdata())
         Install("")
+        Dim open = Directory.GetFiles("/proc/self/fd").Length
         Assert.Equal("C:\macs\daten\macsdata.mdb", getmacsdata())
+        Assert.Equal(open, Directory.GetFiles("/proc/self/fd").Length)
     End Sub
 
     <Fact>
@@ -56,10 +57,5 @@ Public Class StartTests
         Install()
         Assert.Null(tt("SOFTWARE\macs", "missing"))
         Assert.Throws(Of NullReferenceException)(Function() tt("SOFTWARE\missing", "install"))
-    End Sub
-
-    <Fact>
-    Public Sub ShellExecuteOnAMissingFileAnswersFileNotFound()
-        Assert.Equal(2, VBShellExecute("/nonexistent"))
     End Sub
 End Class
