@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 Imports Microsoft.Win32
-Imports System.Windows.Forms
 Imports System.Data.OleDb
 Partial Module Module1
     Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpOperation As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFile As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpParameters As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer

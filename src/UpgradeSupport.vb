@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.Windows.Forms
 Imports DAO
 
 Friend Module UpgradeSupport
