@@ -25,10 +25,9 @@ Partial Module Module1
         Dim myAdapter As OleDbDataAdapter
         Dim myDsv As DataSet
         Dim myDataViewV As DataView
-        Dim V_passwort As String
+        Dim V_datenpfad As String
         myConnectionV = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & getinstall() & "\macs_ff.mde; Jet OLEDB:System Database=" & getinstall() & "\blech_box.mdw; User Id=blech box; Password=YOUR_PASSWORD")
 
-        myDataViewV = Nothing
         myDsv = New DataSet
         myConnectionV.Open()
         Try
@@ -41,15 +40,15 @@ Partial Module Module1
         ' Only the first user row is read, with column 14 taken by position in the SELECT *
         ' result. An empty table makes Item(0) throw.
         If IsDBNull(myDataViewV.Item(0).Item(14)) Then
-            V_passwort = ""
+            V_datenpfad = ""
         Else
-            V_passwort = CStr(myDataViewV.Item(0).Item(14))
+            V_datenpfad = CStr(myDataViewV.Item(0).Item(14))
         End If
         ' An empty or null stored path falls back to the fixed default.
-        If IsDBNull(V_passwort) Or V_passwort = "" Then
+        If V_datenpfad = "" Then
             Return "C:\macs\daten\macsdata.mdb"
         Else
-            Return V_passwort
+            Return V_datenpfad
         End If
     End Function
 
