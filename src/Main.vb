@@ -2,10 +2,10 @@ Option Strict Off
 Option Explicit On
 Partial Module Module1
     Public Sub Main()
-        VBShellExecute(tt("SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\MSACCESS.EXE", ""), """" & getinstall() & "\macs_ff.mde"" /wrkgrp """ & getinstall() & "\blech_box.mdw"" /cmd " & getmacsdata())
+        VBShellExecute(getregvalue("SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\MSACCESS.EXE", ""), """" & getinstall() & "\macs_ff.mde"" /wrkgrp """ & getinstall() & "\blech_box.mdw"" /cmd " & getmacsdata())
     End Sub
 
     Public Function getinstall() As String
-        Return tt("SOFTWARE\macs", "install")
+        Return getregvalue("SOFTWARE\macs", "install")
     End Function
 End Module

@@ -5,7 +5,7 @@ Imports System.Data.OleDb
 Partial Module Module1
     Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpOperation As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFile As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpParameters As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
 
-    Public Function tt(ByVal NameKey As String, ByVal NameValue As String) As String
+    Public Function getregvalue(ByVal NameKey As String, ByVal NameValue As String) As String
 
         Dim key As RegistryKey
         Dim Wert As String
@@ -15,7 +15,7 @@ Partial Module Module1
         ' A missing value comes back as Nothing, which is passed on to the caller unchanged.
         Wert = CType(key.GetValue(NameValue), String)
         key.Close()
-        tt = Wert
+        getregvalue = Wert
 
 
     End Function

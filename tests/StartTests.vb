@@ -55,7 +55,7 @@ Public Class StartTests
     <Fact>
     Public Sub MissingValueIsNothingAndMissingKeyThrows()
         Install()
-        Assert.Null(tt("SOFTWARE\macs", "missing"))
-        Assert.Throws(Of NullReferenceException)(Function() tt("SOFTWARE\missing", "install"))
+        Assert.Null(getregvalue("SOFTWARE\macs", "missing"))
+        Assert.Throws(Of NullReferenceException)(Function() getregvalue("SOFTWARE\missing", "install"))
     End Sub
 End Class
